@@ -426,6 +426,8 @@ Partial Public Class InventoryReportForm
             ' ShowDialog blocks until the dialog closes. Closing this form then ends
             ' Application.Run, and FormClosed writes the settings back.
             .ShowDialog()
+            ' Mono ignores Close on a disabled form, and InitializeComponent disables this one.
+            Me.Enabled = True
             Me.Close()
         End With
 
