@@ -102,6 +102,7 @@ Partial Public Class InventoryReportForm
                         If mdecRec_Cnt > 0 Then
                             'プレビューデータ取得処理
                             ModH2552MH_Main.gintPrintType = 2
+                            objMSG.gobjDT = If(ModH2552MH_Main.gudtラジオボックス項目Data(1).mblnchkNm1_Chk, ModH2552MH_Main.gdtbMain2, ModH2552MH_Main.gdtbMain)
                             With ModH2552MH_Main.gobjCommDB
                                 If .FncGET_MSG(24, 24) = True Then
                                     ModH2552MH_Main.gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
@@ -156,6 +157,7 @@ Partial Public Class InventoryReportForm
 
                             If intSaveDialog = 0 Then
                                 ModH2552MH_Main.gintPrintType = 3
+                                objMSG.gobjDT = If(ModH2552MH_Main.gudtラジオボックス項目Data(1).mblnchkNm1_Chk, ModH2552MH_Main.gdtbMain2, ModH2552MH_Main.gdtbMain)
                                 objMSG.ShowDialog()
                                 objMSG = Nothing
                             End If
