@@ -29,6 +29,10 @@ Friend NotInheritable Class Prog
     Public StaffCode As String = ""
     Public Password As String = ""
     Public SaveStock As Boolean = False                     ' answer to 月末在庫データを保存しますか？
+    Public SaveAs As String = Nothing                       ' typed into a save dialog ("" keeps the offered name); Nothing cancels it
+    Public ReadOnly SaveDialogs As New List(Of String)      ' each save dialog as it opened: "folder|offered name"
+    Public PrintOK As Boolean = True                        ' answer to the print dialog
+    Public ReadOnly PreviewSteps As New Queue(Of Action(Of mFrmRptPrint))   ' done on an open preview, one at a time; none left: closed as above
 
     Private ReadOnly steps As New Queue(Of Action)
     Private ReadOnly errors As New List(Of String)
@@ -174,7 +178,7 @@ Friend NotInheritable Class Prog
         If dialogs.Count = 0 Then quiet += 1 : Return
         quiet = 0
         For Each f In dialogs
-            If Not ages.ContainsKey(f) Then ages(f) = 0 : Seen.Add(f.GetType().Name)
+            If Not ages.ContainsKey(f) Then ages(f) = 0 : Seen.Add(If(TypeOf Field(f, "owner") Is CommonDialog, Field(f, "owner").GetType().Name, f.GetType().Name))
         Next
         Dim top As Form = dialogs(dialogs.Count - 1)
         ages(top) += 1
@@ -201,15 +205,44 @@ Friend NotInheritable Class Prog
         ElseIf top.Text = "担当者" Then
             Find(Of TextBox)(top).Text = StaffCode
             top.AcceptButton.PerformClick()
+        ElseIf TypeOf top Is mFrmRptPrint AndAlso PreviewSteps.Count > 0 Then
+            Dim pv As mFrmRptPrint = CType(top, mFrmRptPrint)
+            If ViewerLines(pv).Length = 0 Then Return                     ' the report is not laid out yet
+            Dim s As Action(Of mFrmRptPrint) = PreviewSteps.Dequeue()
+            ages(top) = 0
+            ' posted, not run here: a step may open a modal dialog, which this timer must answer
+            pv.BeginInvoke(New MethodInvoker(Sub()
+                                                 Try
+                                                     s(pv)
+                                                 Catch ex As Exception
+                                                     Fail("preview step: " & ex.ToString())
+                                                 End Try
+                                             End Sub))
         ElseIf TypeOf top Is mFrmRptPrint Then
             Preview = CType(top, mFrmRptPrint).gobjDT.Copy()
             top.Close()
+        ElseIf TypeOf Field(top, "owner") Is SaveFileDialog Then          ' Mono's file dialog form
+            Dim d As SaveFileDialog = CType(Field(top, "owner"), SaveFileDialog)
+            If ages(top) = 3 Then
+                SaveDialogs.Add(d.InitialDirectory & "|" & d.FileName)
+                If SaveAs IsNot Nothing AndAlso SaveAs <> "" Then CType(Field(d, "fileNameComboBox"), ComboBox).Text = SaveAs
+                Click(CType(Field(d, If(SaveAs Is Nothing, "cancelButton", "openSaveButton")), Button))
+            ElseIf ages(top) = 60 Then
+                Fail("save dialog not answered: " & SaveAs)
+            End If
+        ElseIf TypeOf Field(top, "owner") Is PrintDialog Then
+            If ages(top) = 3 Then Click(top.Controls.OfType(Of Button)().First(Function(b) b.Text = If(PrintOK, "OK", "Cancel")))
         ElseIf TypeOf top Is FrmH2552MH_設定 Then
             SettingsTexts.AddRange(Texts(CType(Field(top, "CntHP"), Control)))
             CallMethod(top, "OnKeyDown", New KeyEventArgs(Keys.F1))
         ElseIf ages(top) = 200 Then
             Fail("a dialog stayed open: " & name & " " & top.Text)
         End If
+    End Sub
+
+    ''' <summary>Clicked from the message loop, not this timer: the click may open a box (overwrite?) that the timer answers.</summary>
+    Private Shared Sub Click(b As Button)
+        b.BeginInvoke(New MethodInvoker(AddressOf b.PerformClick))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -259,6 +292,16 @@ Friend NotInheritable Class Prog
         Next
         Return l
     End Function
+
+    ''' <summary>The lines the preview's viewer shows.</summary>
+    Public Shared Function ViewerLines(f As mFrmRptPrint) As String()
+        Return Find(Of TextBox)(CType(Field(f, "Viewer1"), Control)).Lines
+    End Function
+
+    ''' <summary>A key pressed inside the preview's viewer.</summary>
+    Public Shared Sub PreviewKey(f As mFrmRptPrint, key As Keys)
+        CallMethod(Find(Of TextBox)(CType(Field(f, "Viewer1"), Control)), "OnKeyDown", New KeyEventArgs(key))
+    End Sub
 
     Public Shared Function Find(Of T As Control)(c As Control) As T
         For Each ch As Control In c.Controls
