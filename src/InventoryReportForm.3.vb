@@ -674,6 +674,8 @@ Partial Public Class InventoryReportForm
         gFrmプリント範囲.CntFP.mcntFPintPbar(1) = 0
         For Each objROW As DataRow In objDT.Rows
             lngRows = lngRows + 1
+            gFrmプリント範囲.CntFP.mcntFPintPbar(1) = lngRows
+            gFrmプリント範囲.CntFP.cntsubFP_Disp(6)
 
             str作成項目 = ""
 

@@ -287,8 +287,8 @@ Partial Public Class InventoryReportForm
     '********************************************************************************
     '機能          :PDFファイルの保存先を指定する
     '
-    '返り値        :0       保存がキャンセルされた時
-    '               0以外     それ以外
+    '返り値        :0       保存先が決まった時（ＰＤＦを書き出す）
+    '               0以外     それ以外（キャンセル・使用中・エラー）
     '********************************************************************************
     Private Function subPDFFile_Out() As Integer
 
@@ -305,9 +305,9 @@ Partial Public Class InventoryReportForm
         Dim intPDF_Write_Sts As Integer = ModH2552MH_Main.gobjCommDB.mintCSV_Write_Status 'PDF出力ステータス取得
 
 
-        '書出ステータス(0:キャンセル 1:書出OK 2:書出中ファイル使用中 3:書出エラー(名称文字数オーバーなど))
+        '書出ステータス(0:書出OK 1:キャンセル 2:書出中ファイル使用中 3:書出エラー(名称文字数オーバーなど))
         If intPDF_Write_Sts = 0 Then
-            'PDFファイル書き込みがキャンセルされた時
+            'PDFファイルを書き出す時
             With ModH2552MH_Main.gobjCommDB
                 If .FncGET_MSG(29, 29) = True Then
 
@@ -316,10 +316,9 @@ Partial Public Class InventoryReportForm
             End With
             ModH2552MH_Main.gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
         ElseIf intPDF_Write_Sts = 1 Then
-            'PDFファイルが書き込まれた時
+            'PDFファイル書き込みがキャンセルされた時
 
             With ModH2552MH_Main.gobjCommDB
-                ' Status 1 (written) and status 2 (file in use) both show message 22.
                 If .FncGET_MSG(22, 22) = True Then
                     ModH2552MH_Main.gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
@@ -329,7 +328,7 @@ Partial Public Class InventoryReportForm
             'PDF書き込み実行時にファイルが使用中だった時
 
             With ModH2552MH_Main.gobjCommDB
-                If .FncGET_MSG(22, 22) = True Then
+                If .FncGET_MSG(23, 23) = True Then
                     ModH2552MH_Main.gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
             End With
@@ -346,8 +345,8 @@ Partial Public Class InventoryReportForm
             End With
             ModH2552MH_Main.gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
         End If
-        ' The raw write status is returned. The caller treats 0, which means cancelled, separately
-        ' from every other value.
+        ' The raw write status is returned. The caller writes the PDF on 0 only; every other value
+        ' (cancelled, in use, error) writes nothing.
         Return intPDF_Write_Sts
     End Function
     '******************************************************************************

@@ -13,8 +13,8 @@ Partial Public Class InventoryReportForm
 
     ''' <summary>
     ''' Returns one or two OracleCommands holding SQL text only, with no connection assigned. All
-    ''' filter values are spliced into the text as literals. The company code gintIni会社 is repeated
-    ''' in every subquery because each one reads its own table.
+    ''' filter values but the opening-stock company (:P_KAISYA) are spliced into the text as literals.
+    ''' The company code gintIni会社 is repeated in every subquery because each one reads its own table.
     ''' </summary>
     Private Function fncSQL作成() As List(Of OracleCommand)
 
@@ -289,6 +289,7 @@ Partial Public Class InventoryReportForm
         SJCommandText.Append("  FROM " & vbCrLf)
         SJCommandText.Append("    ZAIRI " & vbCrLf)
         SJCommandText.Append("  WHERE " & vbCrLf)
+        SJCommandText.Append("    ZAIRI.KAISYA = :P_KAISYA AND " & vbCrLf)
         SJCommandText.Append("    ZAIRI.S_DATE = " & w_strStartDate.Replace("/", "") & " AND " & vbCrLf)
         SJCommandText.Append("    ZAIRI.TENPO BETWEEN " & w_str店舗From & " AND " & w_str店舗To & "  AND" & vbCrLf)
         SJCommandText.Append("    ZAIRI.BUMON BETWEEN " & w_str部門From & " AND " & w_str部門To & vbCrLf)
@@ -513,6 +514,7 @@ Partial Public Class InventoryReportForm
 
         strSQL = New OracleCommand(SJCommandText.ToString)
         strSQL.BindByName = True
+        strSQL.Parameters.Add("P_KAISYA", OracleDbType.Int32, gintIni会社, ParameterDirection.Input)
         strSQLList.Add(strSQL)
 
 
@@ -559,6 +561,7 @@ Partial Public Class InventoryReportForm
 
             strSQL = New OracleCommand(SSJCommandText.ToString)
             strSQL.BindByName = True
+            strSQL.Parameters.Add("P_KAISYA", OracleDbType.Int32, gintIni会社, ParameterDirection.Input)
             strSQLList.Add(strSQL)
 
         End If

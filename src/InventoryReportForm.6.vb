@@ -50,6 +50,7 @@ Partial Public Class InventoryReportForm
                 gFrmプリント範囲.CntFP.mcntFPintPbar(1) = 0
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(6)
             End If
+            .Dispose()
         End With
 
 

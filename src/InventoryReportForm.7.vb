@@ -38,9 +38,8 @@ Partial Public Class InventoryReportForm
 
         ldtm日付From = Date.Parse(gFrmプリント範囲.txt日付From.Text)
         ' The first day of the From month minus one day gives the last day of the previous month,
-        ' which crosses into the previous year for a January From. Movements are counted from From
-        ' itself, so the days between that month start and From fall in neither the opening
-        ' balance nor the movements.
+        ' which crosses into the previous year for a January From. Movements are counted from the
+        ' day after it, the first day of the From month, so a From later in the month skips none.
         lstrStartDate = New Date(ldtm日付From.Year, ldtm日付From.Month, 1).AddDays(-1)
 
         With gobj日付管理
@@ -53,13 +52,14 @@ Partial Public Class InventoryReportForm
 
         '-- 在庫が存在していた更新を取消すためにデリートを発行する
         lstrSQL_DEL = New StringBuilder
-        ' Company and target date are concatenated into the text. Only the store range is bound,
-        ' because department is not used in this delete.
+        ' Company and target date are concatenated into the text. The store and department ranges
+        ' are bound, the same ones the INSERT rebuilds.
         lstrSQL_DEL.Append("DELETE FROM ZAIRI " & vbNewLine)
         lstrSQL_DEL.Append("WHERE " & vbNewLine)
         lstrSQL_DEL.Append("S_DATE = " & lint対象日付 & " AND " & vbNewLine)
         lstrSQL_DEL.Append("KAISYA = " & gintIni会社.ToString & " AND " & vbNewLine)
-        lstrSQL_DEL.Append("TENPO BETWEEN :P_TENPO_FROM AND :P_TENPO_TO")
+        lstrSQL_DEL.Append("TENPO BETWEEN :P_TENPO_FROM AND :P_TENPO_TO AND " & vbNewLine)
+        lstrSQL_DEL.Append("BUMON BETWEEN :P_BUMON_FROM AND :P_BUMON_TO")
 
         lobjOraDB_DEL = New OracleCommand(lstrSQL_DEL.ToString)
 
@@ -68,6 +68,8 @@ Partial Public Class InventoryReportForm
         lobjOraDB_DEL.BindByName = True
         lobjOraDB_DEL.Parameters.Add("P_TENPO_FROM", OracleDbType.Varchar2, gFrmプリント範囲.txt店舗From.Text, ParameterDirection.Input)
         lobjOraDB_DEL.Parameters.Add("P_TENPO_TO", OracleDbType.Varchar2, gFrmプリント範囲.txt店舗To.Text, ParameterDirection.Input)
+        lobjOraDB_DEL.Parameters.Add("P_BUMON_FROM", OracleDbType.Varchar2, gFrmプリント範囲.txt部門From.Text, ParameterDirection.Input)
+        lobjOraDB_DEL.Parameters.Add("P_BUMON_TO", OracleDbType.Varchar2, gFrmプリント範囲.txt部門To.Text, ParameterDirection.Input)
 
         lst_lobjOraDBList.Add(lobjOraDB_DEL)
 
@@ -283,6 +285,7 @@ Partial Public Class InventoryReportForm
         lstrSQL_ZAI.Append("  FROM " & vbNewLine)
         lstrSQL_ZAI.Append("    ZAIRI " & vbNewLine)
         lstrSQL_ZAI.Append("  WHERE " & vbNewLine)
+        lstrSQL_ZAI.Append("    ZAIRI.KAISYA = :P_KAISYA AND " & vbNewLine)
         lstrSQL_ZAI.Append("    ZAIRI.S_DATE = " & strZAIRIStartDate.Replace("/", "") & " AND " & vbNewLine)
         lstrSQL_ZAI.Append("    ZAIRI.TENPO BETWEEN :P_TENPO_FROM AND :P_TENPO_TO  AND" & vbNewLine)
         lstrSQL_ZAI.Append("    ZAIRI.BUMON BETWEEN :P_BUMON_FROM AND :P_BUMON_TO" & vbNewLine)
@@ -454,17 +457,18 @@ Partial Public Class InventoryReportForm
         lstrSQL_ZAI.Append("ORDER BY ZAIKO.TENPO,ZAIKO.BUMON " & vbNewLine)
 
 
-        ' Six parameters feed every placeholder in the nested subqueries through BindByName. The
-        ' date bounds are the form text with slashes removed, so they must keep the yyyyMMdd digit
-        ' order to compare against S_DATE.
+        ' Seven parameters feed every placeholder in the nested subqueries through BindByName. The
+        ' date bounds are yyyyMMdd (the first day of the From month, and the To text with slashes
+        ' removed) to compare against S_DATE.
         lobjOraCmd = New OracleCommand(lstrSQL_ZAI.ToString)
         lobjOraCmd.BindByName = True
         lobjOraCmd.Parameters.Add("P_TENPO_FROM", OracleDbType.Varchar2, gFrmプリント範囲.txt店舗From.Text, ParameterDirection.Input)
         lobjOraCmd.Parameters.Add("P_TENPO_TO", OracleDbType.Varchar2, gFrmプリント範囲.txt店舗To.Text, ParameterDirection.Input)
         lobjOraCmd.Parameters.Add("P_BUMON_FROM", OracleDbType.Varchar2, gFrmプリント範囲.txt部門From.Text, ParameterDirection.Input)
         lobjOraCmd.Parameters.Add("P_BUMON_TO", OracleDbType.Varchar2, gFrmプリント範囲.txt部門To.Text, ParameterDirection.Input)
-        lobjOraCmd.Parameters.Add("P_SDATE_FROM", OracleDbType.Varchar2, gFrmプリント範囲.txt日付From.Text.Replace("/", ""), ParameterDirection.Input)
+        lobjOraCmd.Parameters.Add("P_SDATE_FROM", OracleDbType.Varchar2, lstrStartDate.AddDays(1).ToString("yyyyMMdd"), ParameterDirection.Input)
         lobjOraCmd.Parameters.Add("P_SDATE_TO", OracleDbType.Varchar2, gFrmプリント範囲.txt日付To.Text.Replace("/", ""), ParameterDirection.Input)
+        lobjOraCmd.Parameters.Add("P_KAISYA", OracleDbType.Int32, gintIni会社, ParameterDirection.Input)
 
         lst_lobjOraDBList.Add(lobjOraCmd)
 

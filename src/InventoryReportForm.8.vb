@@ -152,11 +152,14 @@ Partial Public Class InventoryReportForm
         mstrCom.Append("WHERE " & vbCrLf)
         mstrCom.Append("S_DATE = " & str前月SDATE.Replace("/", "") & " AND " & vbCrLf)
         mstrCom.Append("KAISYA = " & gintIni会社.ToString & " AND " & vbCrLf)
-        ' The DELETE limits by store range only. It clears every BUMON of those stores, while the
-        ' INSERT below re-creates only departments inside the BUMON range.
-        mstrCom.Append("TENPO BETWEEN " & Val(gFrmプリント範囲.txt店舗From.Text).ToString & " AND " & Val(gFrmプリント範囲.txt店舗To.Text).ToString)
+        ' The DELETE limits by the store and department ranges, the same ones the INSERT below
+        ' re-creates.
+        mstrCom.Append("TENPO BETWEEN " & Val(gFrmプリント範囲.txt店舗From.Text).ToString & " AND " & Val(gFrmプリント範囲.txt店舗To.Text).ToString & " AND " & vbCrLf)
+        mstrCom.Append("BUMON BETWEEN :P_BUMON_FROM AND :P_BUMON_TO")
         objCom = New OracleCommand(mstrCom.ToString)
         objCom.BindByName = True
+        objCom.Parameters.Add("P_BUMON_FROM", OracleDbType.Decimal, Val(gFrmプリント範囲.txt部門From.Text), ParameterDirection.Input)
+        objCom.Parameters.Add("P_BUMON_TO", OracleDbType.Decimal, Val(gFrmプリント範囲.txt部門To.Text), ParameterDirection.Input)
         mListCom.Add(objCom)
 
         Dim mstrSELECT As New StringBuilder
@@ -169,10 +172,9 @@ Partial Public Class InventoryReportForm
         mstrSELECTZaitz.Append("  (SELECT" & vbCrLf)
         mstrSELECTZaitz.Append("    KAISYA,CD,TAN_DATE" & vbCrLf)
         mstrSELECTZaitz.Append("  FROM TANRI" & vbCrLf)
-        ' The From text with slashes removed is compared as a yyyyMMdd number, so month and day
-        ' must carry leading zeros. A missing zero yields too few digits and breaks every date
-        ' comparison below.
-        mstrSELECTZaitz.Append("  WHERE TANRI.TAN_DATE < " & Val(gFrmプリント範囲.txt日付From.Text.Replace("/", "")).ToString & " ) TANRI" & vbCrLf)
+        ' The first day of the From month, as a yyyyMMdd number, bounds the count date here and
+        ' every movement below, so the row holds the stock at the end of the previous month.
+        mstrSELECTZaitz.Append("  WHERE TANRI.TAN_DATE < " & d初日.ToString("yyyyMMdd") & " ) TANRI" & vbCrLf)
         mstrSELECTZaitz.Append("WHERE" & vbCrLf)
         mstrSELECTZaitz.Append("  TENPO.KAISYA = " & gintIni会社.ToString & " AND" & vbCrLf)
         mstrSELECTZaitz.Append("  TENPO.CD BETWEEN " & Val(gFrmプリント範囲.txt店舗From.Text).ToString & "  AND " & Val(gFrmプリント範囲.txt店舗To.Text).ToString & "  AND" & vbCrLf)
@@ -250,13 +252,13 @@ Partial Public Class InventoryReportForm
         mstrSELECT.Append("  TENPO.CD = URTZM.TENPO AND" & vbCrLf)
         mstrSELECT.Append("  URTZM.KAISYA = " & gintIni会社.ToString & "  AND" & vbCrLf)
         mstrSELECT.Append("  URTZM.DELDATE = 0 AND" & vbCrLf)
-        ' Movements count only strictly after the count date and strictly before the From date.
-        ' Rows dated on either boundary day are left out, and the purchase and transfer views use
-        ' the same window.
+        ' Movements count only strictly after the count date and strictly before the first day of
+        ' the From month. Rows dated on either boundary day are left out, and the purchase and
+        ' transfer views use the same window.
         mstrSELECT.Append("  URTZM.S_DATE > TENPO.TAN_DATE AND" & vbCrLf)
         mstrSELECT.Append("  URTZM.KUBN IN (1,2) AND" & vbCrLf)
         mstrSELECT.Append("  URTZM.BUMON BETWEEN " & Val(gFrmプリント範囲.txt部門From.Text).ToString & "  AND " & Val(gFrmプリント範囲.txt部門To.Text).ToString & "  AND" & vbCrLf)
-        mstrSELECT.Append("  URTZM.S_DATE < " & Val(gFrmプリント範囲.txt日付From.Text.Replace("/", "")).ToString & vbCrLf)
+        mstrSELECT.Append("  URTZM.S_DATE < " & d初日.ToString("yyyyMMdd") & vbCrLf)
         mstrSELECT.Append("GROUP BY URTZM.TENPO,URTZM.JAN" & vbCrLf)
         mstrSELECT.Append(") URTZM_ZAI," & vbCrLf)
         mstrSELECT.Append("(SELECT" & vbCrLf)
@@ -272,7 +274,7 @@ Partial Public Class InventoryReportForm
         mstrSELECT.Append("  SITZM.DELDATE = 0 AND " & vbCrLf)
         mstrSELECT.Append("  SITZM.KUBN IN (1,2,11,12) AND " & vbCrLf)
         mstrSELECT.Append("  SITZM.S_DATE > TENPO.TAN_DATE AND" & vbCrLf)
-        mstrSELECT.Append("  SITZM.S_DATE < " & Val(gFrmプリント範囲.txt日付From.Text.Replace("/", "")).ToString & vbCrLf)
+        mstrSELECT.Append("  SITZM.S_DATE < " & d初日.ToString("yyyyMMdd") & vbCrLf)
         mstrSELECT.Append("GROUP BY SITZM.TENPO,SITZM.JAN" & vbCrLf)
         mstrSELECT.Append(") SITZM_ZAI," & vbCrLf)
         mstrSELECT.Append("(SELECT" & vbCrLf)
@@ -292,7 +294,7 @@ Partial Public Class InventoryReportForm
         mstrSELECT.Append("  IDOTZ.KUBN IN (1,2) AND" & vbCrLf)
         mstrSELECT.Append("  IDOTZ.KAISYA = " & gintIni会社.ToString & "  AND" & vbCrLf)
         mstrSELECT.Append("  IDOTZ.S_DATE > TENPO.TAN_DATE AND" & vbCrLf)
-        mstrSELECT.Append("  IDOTZ.S_DATE < " & Val(gFrmプリント範囲.txt日付From.Text.Replace("/", "")).ToString & vbCrLf)
+        mstrSELECT.Append("  IDOTZ.S_DATE < " & d初日.ToString("yyyyMMdd") & vbCrLf)
         mstrSELECT.Append("GROUP BY IDOTZ.TENPO,IDOTZ.JAN" & vbCrLf)
         mstrSELECT.Append(") IDOTZ_ZAI, " & vbCrLf)
         mstrSELECT.Append("(SELECT" & vbCrLf)
@@ -309,7 +311,7 @@ Partial Public Class InventoryReportForm
         mstrSELECT.Append("  IDOTZ.FRKUBN IN (1,11,90,99) AND" & vbCrLf)
         mstrSELECT.Append("  IDOTZ.KAISYA = " & gintIni会社.ToString & "  AND" & vbCrLf)
         mstrSELECT.Append("  IDOTZ.S_DATE > TENPO.TAN_DATE AND" & vbCrLf)
-        mstrSELECT.Append("  IDOTZ.S_DATE < " & Val(gFrmプリント範囲.txt日付From.Text.Replace("/", "")).ToString & vbCrLf)
+        mstrSELECT.Append("  IDOTZ.S_DATE < " & d初日.ToString("yyyyMMdd") & vbCrLf)
         mstrSELECT.Append("GROUP BY IDOTZ.TENPO,IDOTZ.JAN" & vbCrLf)
         mstrSELECT.Append(") FRI_ZAI " & vbCrLf)
         mstrSELECT.Append("WHERE" & vbCrLf)
@@ -365,8 +367,10 @@ Partial Public Class InventoryReportForm
             Else
                 fncSQL_Read_Exec = False
             End If
+            objDR.Close()
+            objCom.Dispose()
         Catch ex As Exception
-            gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+            gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, ex)
             fncSQL_Read_Exec = False
             Exit Function
         End Try

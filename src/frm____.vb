@@ -3,8 +3,8 @@ Option Explicit On
 Imports Oracle.DataAccess.Client
 
 ''' <summary>
-''' Runs the commands in list order on one connection. The result is OK when all succeed and Abort
-''' on the first failure.
+''' Runs the commands in list order on one connection. The result is OK when all succeed, Abort
+''' on the first failure and Cancel when the user stops it between commands.
 ''' </summary>
 Public Class mFrm在庫集計
     Private gstrIniオラクル As String = ""              'DB接続文字列
@@ -55,6 +55,10 @@ Public Class mFrm在庫集計
                 End If
                 pbrsyori.Value += 1
                 System.Windows.Forms.Application.DoEvents()
+                If gblnCancel Then
+                    Me.DialogResult = DialogResult.Cancel
+                    Return
+                End If
             Next
         Catch ex As Exception
             gobjCommDB.psbログ出力ERR("データベース例外エラー," & gstrPGMID, _

@@ -18,8 +18,8 @@ Public Class mFrmRptPrint
     Delegate Sub CreatereportDelegate()
 
     ''' <summary>
-    ''' Runs on every invalidation, so size, position and zoom are set again from the screen
-    ''' settings each time the form repaints.
+    ''' Runs on the first invalidation only: size, position and zoom are set once from the screen
+    ''' settings, and a later repaint keeps what the user changed.
     ''' </summary>
     Private Sub mFrmRptPrint_Invalidated(sender As Object, e As InvalidateEventArgs) Handles Me.Invalidated
 
@@ -45,6 +45,7 @@ Public Class mFrmRptPrint
         Me.Viewer1.ReportViewer.Zoom = CType(gobj画面.PdecZoom, Single)
 
         Frm = Nothing
+        RemoveHandler Me.Invalidated, AddressOf mFrmRptPrint_Invalidated
     End Sub
 
     Private Sub mFrmRptPrint_get_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -83,7 +83,7 @@ Public Class mclsDbDataAccess
             Dim strParam As String = ""
             For i As Integer = 0 To objCmd.Parameters.Count - 1
                 strParam = strParam & objCmd.Parameters(i).ToString & " = "
-                strParam = strParam & objCmd.Parameters(i).Value.ToString & ","
+                strParam = strParam & Convert.ToString(objCmd.Parameters(i).Value) & ","
             Next
             gobjCommDB.psbログ出力ERR("データベース検索エラー," & gstrPGMID, _
                                         objCmd.CommandText & strParam, _
@@ -102,7 +102,7 @@ Public Class mclsDbDataAccess
             Dim strParam As String = ""
             For i As Integer = 0 To objCmd.Parameters.Count - 1
                 strParam = strParam & objCmd.Parameters(i).ToString & " = "
-                strParam = strParam & objCmd.Parameters(i).Value.ToString & ","
+                strParam = strParam & Convert.ToString(objCmd.Parameters(i).Value) & ","
             Next
             gobjCommDB.psbログ出力ERR("データベース検索例外エラー," & gstrPGMID, _
                                         objCmd.CommandText & strParam, _

@@ -146,16 +146,17 @@ INSERT INTO TANTO VALUES (1, 1, '山田'), (1, 7, '佐藤');
         End Using
     End Sub
 
-    ' Job 6: F9 rebuilds ZAIRI of the month before From (S_DATE 20240430) per store and department.
+    ' Job 6: F9 rebuilds ZAIRI of the month before From (S_DATE 20240430) per store and department, with the
+    ' stock at that month end also for a From later in May.
     <Fact>
     Public Sub F9_RebuildsPreviousMonthStock()
         Using p As New Prog(Base & "
 INSERT INTO SYOHN (KAISYA, TENPO, BUMON, CD, NM, DKIN, SDKIN, BUDUMI_PKIN, BUDUMI_KIN) VALUES
  (1, 1, 10, 1001, '緑茶', 60, 100, 70, 30), (1, 1, 10, 1002, '缶コーヒー', 90, 150, 100, 50),
  (1, 1, 20, 2001, 'Tシャツ', 800, 1000, 600, 400), (1, 2, 10, 1001, '緑茶', 60, 100, 70, 30);
-INSERT INTO TANRI VALUES (1, 1, 20240320), (1, 1, 20240420);
+INSERT INTO TANRI VALUES (1, 1, 20240320), (1, 1, 20240420), (1, 1, 20240505);
 INSERT INTO ZAITZ (KAISYA, S_DATE, TENPO, BUMON, JAN, TAKOSU, TYKOSU) VALUES
- (1, 20240320, 1, 10, 1001, 99, 99), (1, 20240420, 1, 10, 1001, 10, 10), (1, 20240420, 1, 20, 2001, 2, 2);
+ (1, 20240320, 1, 10, 1001, 99, 99), (1, 20240420, 1, 10, 1001, 10, 10), (1, 20240420, 1, 20, 2001, 2, 2), (1, 20240505, 1, 10, 1001, 88, 88);
 INSERT INTO SITZM (KAISYA, S_DATE, TENPO, BUMON, JAN, KUBN, KOSU) VALUES
  (1, 20240425, 1, 10, 1001, 1, 5), (1, 20240501, 1, 10, 1001, 1, 50), (1, 20240410, 2, 10, 1001, 1, 4);
 INSERT INTO URTZM (KAISYA, S_DATE, TENPO, BUMON, JAN, KUBN, KOSU) VALUES
@@ -164,11 +165,12 @@ INSERT INTO IDOTZ (KAISYA, S_DATE, TENPO, BUMON, JAN, KUBN, FRKUBN, KOSU) VALUES
  (1, 20240422, 1, 10, 1002, 2, 0, 4), (1, 20240423, 1, 10, 1002, 11, 1, -1);
 " & ZairiCols & "(1, 20240430, 1, 10, 9999, 9999, 9999, 0, 0), (1, 20240430, 2, 20, 5555, 5555, 5555, 0, 0), (1, 20240331, 1, 10, 777, 777, 777, 0, 0);")
             p.Run(Sub()
-                      Dates("2024/05/01", "2024/05/31")
+                      Dates("2024/05/15", "2024/05/31")
                       Prog.Press(Keys.F9)
                   End Sub)
             Assert.Equal({"前月の在庫データを登録しました"}, p.Messages)
-            ' store 1, count of 2024/04/20 (the 03/20 one is older); movements after the count day and before From:
+            ' store 1, count of 2024/04/20 (the 03/20 one is older, the 05/05 one in May); movements after the count day
+            ' and before May:
             '  1001: 10 + 5 bought - 3 sold = 12 -> 1200 / 840 / 360  (the sale on the count day and the buy on 05/01 are out)
             '  1002: no count, 4 moved in, 1 transferred out = 3 -> 450 / 300 / 150      dept 10: 1650 / 1140 / 510
             '  2001: counted 2, no movement -> 2000 / 1200 / 800
@@ -213,19 +215,30 @@ INSERT INTO ZAITZ (KAISYA, S_DATE, TENPO, BUMON, JAN, TAKOSU, TYKOSU) VALUES (1,
 INSERT INTO SYOHN (KAISYA, TENPO, BUMON, CD, NM, DKIN, SDKIN, BUDUMI_PKIN, BUDUMI_KIN) VALUES (1, 1, 10, 1001, '緑茶', 60, 100, 70, 30);
 INSERT INTO SITZM (KAISYA, S_DATE, TENPO, BUMON, JAN, KUBN, KOSU, SDKEI, BUDUMI_PKEI, BUDUMI_KEI) VALUES (1, 20240510, 1, 10, 1001, 1, 5, 500, 350, 150);
 INSERT INTO URTZM (KAISYA, S_DATE, TENPO, BUMON, JAN, KUBN, KOSU, URKEI, DKIN, SDKEI, BUDUMI_PKEI, BUDUMI_KEI) VALUES (1, 20240515, 1, 10, 1001, 1, 2, 300, 60, 200, 140, 60);
-" & ZairiCols & "(1, 20240430, 1, 10, 1000, 700, 300, 50, 20), (1, 20240531, 1, 10, 1, 1, 1, 1, 1);")
+" & ZairiCols & "(1, 20240430, 1, 10, 1000, 700, 300, 50, 20), (1, 20240531, 1, 10, 1, 1, 1, 1, 1), (2, 20240430, 1, 10, 5000, 5000, 5000, 5000, 5000);")
+            Const SavedOf As String = "SELECT TENPO, BUMON, ZAI_SDKIN, ZAI_DUMIPKIN, ZAI_DUMIKIN, RIEKI_DUMIPKIN, RIEKI_DUMIKIN FROM ZAIRI WHERE S_DATE = 20240531 ORDER BY TENPO, BUMON"
+            ' store 1 dept 10: opening 1000/700/300 (company 2's row of that store and department is not its own);
+            '  May: bought 5, sold 2 -> 3 x (100/70/30) = 300/210/90
+            '  stock 1300 / 910 / 390; profit P = 50 + 700 + 350 bought - 910 = 190, E = 20 + 300 + 150 - 390 = 80
+            ' every other store x department pair (2 x 2 in range) gets a row of zeros; the old 20240531 row is replaced
+            Dim saved = {"1,10,1300,910,390,190,80", "1,20,0,0,0,0,0", "2,10,0,0,0,0,0", "2,20,0,0,0,0,0"}
             p.SaveStock = True
             p.Run(Sub()
                       Dates("2024/05/01", "2024/05/31")
                       Prog.Press(Keys.F5)
                   End Sub)
             Assert.Equal({"月末在庫データを保存しますか？", "在庫データを登録しました"}, p.Messages)
-            ' store 1 dept 10: opening 1000/700/300; May: bought 5, sold 2 -> 3 x (100/70/30) = 300/210/90
-            '  stock 1300 / 910 / 390; profit P = 50 + 700 + 350 bought - 910 = 190, E = 20 + 300 + 150 - 390 = 80
-            ' every other store x department pair (2 x 2 in range) gets a row of zeros; the old 20240531 row is replaced
-            Assert.Equal({"1,10,1300,910,390,190,80", "1,20,0,0,0,0,0", "2,10,0,0,0,0,0", "2,20,0,0,0,0,0"},
-                         p.Rows("SELECT TENPO, BUMON, ZAI_SDKIN, ZAI_DUMIPKIN, ZAI_DUMIKIN, RIEKI_DUMIPKIN, RIEKI_DUMIKIN FROM ZAIRI WHERE S_DATE = 20240531 ORDER BY TENPO, BUMON"))
-            Assert.Equal({"1,10,1000,700,300"}, p.Rows(ZairiOf & "20240430"))
+            Assert.Equal(saved, p.Rows(SavedOf))
+            Assert.Equal({"1,10,1000,700,300"}, p.Rows(ZairiOf & "20240430 AND KAISYA = 1"))
+            ' Department 10 alone, from 05/11: May's movements still count from 05/01 on the 04/30 stock,
+            ' and the rows of department 20 stay as they were.
+            p.Run(Sub()
+                      Prog.Type(Prog.Screen().txt部門To, "10")
+                      Dates("2024/05/11", "2024/05/31")
+                      Prog.Press(Keys.F5)
+                  End Sub)
+            Assert.Equal(4, p.Messages.Count)
+            Assert.Equal(saved, p.Rows(SavedOf))
         End Using
     End Sub
 
