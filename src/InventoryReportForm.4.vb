@@ -222,6 +222,13 @@ Partial Public Class InventoryReportForm
                     End Try
 
                 Case 9
+                    ' An input error, an empty or invalid date among them, stops the aggregation with
+                    ' message 17 as it stops the outputs, before the From date is parsed.
+                    If .mblnERR_On = True Then
+                        If ModH2552MH_Main.gobjCommDB.FncGET_MSG(17, 17) = True Then .CntFP.mcntFPstrMsg = ModH2552MH_Main.gobjCommDB.mstrMsg_1
+                        .CntFP.cntsubFP_Disp(5)
+                        Exit Sub
+                    End If
                     Try
                         ' This reruns only the stock aggregation, so only gdtbMain is disposed
                         ' afterwards.

@@ -242,8 +242,8 @@ INSERT INTO URTZM (KAISYA, S_DATE, TENPO, BUMON, JAN, KUBN, KOSU, URKEI, DKIN, S
         End Using
     End Sub
 
-    ' Job 9: a wrong box sets the error flag and shows its note (or message 17); every output then stops
-    ' with message 17 until the box is put right.
+    ' Job 9: a wrong box sets the error flag and shows its note (or message 17); every output and F9 then
+    ' stop with message 17 until the box is put right.
     <Fact>
     Public Sub InputErrors_StopEveryOutputUntilPutRight()
         Using p As New Prog(Base)
@@ -260,7 +260,7 @@ INSERT INTO URTZM (KAISYA, S_DATE, TENPO, BUMON, JAN, KUBN, KOSU, URKEI, DKIN, S
                           Prog.Type(c.Item1, c.Item2)
                           Assert.True(s.mblnERR_On, c.Item2)
                           Assert.Contains(c.Item4, Prog.Texts(s.CntFP))
-                          For Each k In {Keys.F5, Keys.F6, Keys.F7, Keys.F8}
+                          For Each k In {Keys.F5, Keys.F6, Keys.F7, Keys.F8, Keys.F9}
                               s.CntFP.mcntFPstrMsg = "" : s.CntFP.cntsubFP_Disp(5)   ' blank the line: each key must show 17 itself
                               Prog.Press(k)
                               Assert.Contains(Msg17, Prog.Texts(s.CntFP))
