@@ -219,7 +219,7 @@ INSERT INTO URTZM (KAISYA, S_DATE, TENPO, BUMON, JAN, KUBN, KOSU, URKEI, DKIN, S
             Assert.Contains("<XmlCSV_WRITE_PATHLast>" & out & "<", File.ReadAllText(p.IniFile, SJIS))
             Dim lines = File.ReadAllText(Path.Combine(out, "在庫.csv"), SJIS).Split({vbCrLf}, StringSplitOptions.None)
             Assert.Equal(Title & "(H2552MH)", lines(0))
-            ' FAULT (reported): the default layout (InventoryReportForm.2.vb, subXML_NoFile 帳票ヘッダーA/B) titles the
+            ' FAULT (reported): the default layout (InventoryReportForm.ScreenDefinition.vb, subXML_NoFile 帳票ヘッダーA/B) titles the
             ' columns after the store ones 日付,曜,件数,売上合計,入金合計 and then blanks, not this report's columns;
             ' so only the store titles and the count (25 titles, each followed by a comma, as the rows) are held here.
             Assert.StartsWith("店舗ｺｰﾄﾞ,店舗名称,", lines(1))
