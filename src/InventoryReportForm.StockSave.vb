@@ -9,8 +9,6 @@ Partial Public Class InventoryReportForm
     '------------------------------------------------------------------------------
     Private Sub sub在庫保存処理()
 
-        Dim gFrmプリント範囲 As Frmプリント範囲.mFrmプリント範囲 = ModH2552MH_Main.gFrmプリント範囲
-
         '進行状況表示
         With gFrmプリント範囲
             .CntFP.mcntFPintPbar(0) = 5

@@ -79,7 +79,7 @@ Public Class RptH2552MHOut
         '
         'lblTitle
         '
-        Me.lblTitle.Text = Trim(ModH2552MH_Main.gHeaderTitle)
+        Me.lblTitle.Text = Trim(gHeaderTitle)
         Me.lblTitle.Width = 100
         '
         'lblTENPO_CD
