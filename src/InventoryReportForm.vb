@@ -194,23 +194,23 @@ Partial Public Class InventoryReportForm
         ' CInt and CLng throw InvalidCastException when a setting is empty or not numeric, which
         ' stops Load with an exception.
         gintIni店舗 = CInt(gobjCommDB.Xml初期設定.Xml店舗)
-        gstrIni名称 = CStr(gobjCommDB.Xml初期設定.Xml名称)
+        gstrIni名称 = gobjCommDB.Xml初期設定.Xml名称
         gintIni端末 = CInt(gobjCommDB.Xml初期設定.Xml端末)
-        gstrIni端末名称 = CStr(gobjCommDB.Xml初期設定.Xml端末名称)
+        gstrIni端末名称 = gobjCommDB.Xml初期設定.Xml端末名称
         glngIni担当者 = CLng(gobjCommDB.Xml初期設定.Xml担当者)
         gintInt複数起動 = CInt(gobjCommDB.Xml初期設定.Xml複数起動)
 
-        gstrIniオラクル = CStr(gobjCommDB.Xml初期設定.Xmlオラクル)
-        gstrIniCSV_READ_PATH = CStr(gobjCommDB.Xml初期設定.XmlCSV_READ_PATH)
-        gstrIniCSV_READ_PATHLast = CStr(gobjCommDB.Xml初期設定.XmlCSV_READ_PATHLast)
+        gstrIniオラクル = gobjCommDB.Xml初期設定.Xmlオラクル
+        gstrIniCSV_READ_PATH = gobjCommDB.Xml初期設定.XmlCSV_READ_PATH
+        gstrIniCSV_READ_PATHLast = gobjCommDB.Xml初期設定.XmlCSV_READ_PATHLast
         gintIniCSV_READ_Last = CInt(gobjCommDB.Xml初期設定.XmlCSV_READ_Last)
-        gstrIniCSV_WRITE_PATH = CStr(gobjCommDB.Xml初期設定.XmlCSV_WRITE_PATH)
-        gstrIniCSV_WRITE_PATHLast = CStr(gobjCommDB.Xml初期設定.XmlCSV_WRITE_PATHLast)
+        gstrIniCSV_WRITE_PATH = gobjCommDB.Xml初期設定.XmlCSV_WRITE_PATH
+        gstrIniCSV_WRITE_PATHLast = gobjCommDB.Xml初期設定.XmlCSV_WRITE_PATHLast
         gintIniCSV_WRITE_Last = CInt(gobjCommDB.Xml初期設定.XmlCSV_WRITE_Last)
-        gstrIniEXCEL_PATH = CStr(gobjCommDB.Xml初期設定.XmlEXCEL_PATH)
-        gstrIniPDF_PATH = CStr(gobjCommDB.Xml初期設定.XmlPDF_PATH)
-        gstrIniLOG_PATH = CStr(gobjCommDB.Xml初期設定.XmlLOG_PATH)
-        gstrIniLOG = CStr(gobjCommDB.Xml初期設定.XmlLOG)
+        gstrIniEXCEL_PATH = gobjCommDB.Xml初期設定.XmlEXCEL_PATH
+        gstrIniPDF_PATH = gobjCommDB.Xml初期設定.XmlPDF_PATH
+        gstrIniLOG_PATH = gobjCommDB.Xml初期設定.XmlLOG_PATH
+        gstrIniLOG = gobjCommDB.Xml初期設定.XmlLOG
         gintIni端末Level = CInt(gobjCommDB.Xml初期設定.Xml端末Level)
         gintIni担当Level = CInt(gobjCommDB.Xml初期設定.Xml担当Level)
         gintIniメンテMode = CInt(gobjCommDB.Xml初期設定.XmlメンテMode)
@@ -219,7 +219,7 @@ Partial Public Class InventoryReportForm
         gintIniPrintNo = CInt(gobjCommDB.Xml初期設定.XmlPrintNo)
         gintIni検索 = CInt(gobjCommDB.Xml初期設定.Xml検索)
         gintIni処理店舗 = CInt(gobjCommDB.Xml初期設定.Xml処理店舗)
-        gstrIniプリンター = CStr(gobjCommDB.Xml初期設定.Xmlプリンター)
+        gstrIniプリンター = gobjCommDB.Xml初期設定.Xmlプリンター
         gintIni週開始曜日 = CInt(gobjCommDB.Xml初期設定.Xml週開始曜日)
 
         gintIni下代表示 = CInt(gobjCommDB.Xml初期設定.Xml下代表示)
@@ -321,65 +321,65 @@ Partial Public Class InventoryReportForm
             .CntFP.mcntFP_Init()
 
             .CntFP.mcntFPintF_FUNC(0) = True
-            .CntFP.mcntFPintF_FUNC(1) = True
-            .CntFP.mcntFPstrL_NAME(1) = "F1"
-            .CntFP.mcntFPstrB_NAME(1) = "終了"
-            .CntFP.mcntFPcolBColor(1) = Color.LightCoral
-            .CntFP.mcntFPcolFColor(1) = Color.Black
+            .CntFP.mcntFPintF_FUNC(C_F終了) = True
+            .CntFP.mcntFPstrL_NAME(C_F終了) = "F1"
+            .CntFP.mcntFPstrB_NAME(C_F終了) = "終了"
+            .CntFP.mcntFPcolBColor(C_F終了) = Color.LightCoral
+            .CntFP.mcntFPcolFColor(C_F終了) = Color.Black
 
-            .CntFP.mcntFPintF_FUNC(3) = False
-            .CntFP.mcntFPstrL_NAME(3) = "F3"
-            .CntFP.mcntFPstrB_NAME(3) = "中止"
-            .CntFP.mcntFPcolBColor(3) = Color.LightPink
-            .CntFP.mcntFPcolFColor(3) = Color.Red
+            .CntFP.mcntFPintF_FUNC(C_F中止) = False
+            .CntFP.mcntFPstrL_NAME(C_F中止) = "F3"
+            .CntFP.mcntFPstrB_NAME(C_F中止) = "中止"
+            .CntFP.mcntFPcolBColor(C_F中止) = Color.LightPink
+            .CntFP.mcntFPcolFColor(C_F中止) = Color.Red
 
-            .CntFP.mcntFPintF_FUNC(5) = True
-            .CntFP.mcntFPstrL_NAME(5) = "F5"
-            .CntFP.mcntFPstrB_NAME(5) = "表示"
-            .CntFP.mcntFPcolBColor(5) = gcolB表示
-            .CntFP.mcntFPcolFColor(5) = gcolF表示
+            .CntFP.mcntFPintF_FUNC(C_F印刷) = True
+            .CntFP.mcntFPstrL_NAME(C_F印刷) = "F5"
+            .CntFP.mcntFPstrB_NAME(C_F印刷) = "表示"
+            .CntFP.mcntFPcolBColor(C_F印刷) = gcolB表示
+            .CntFP.mcntFPcolFColor(C_F印刷) = gcolF表示
 
-            .CntFP.mcntFPintF_FUNC(6) = True
-            .CntFP.mcntFPstrL_NAME(6) = "F6"
-            .CntFP.mcntFPstrB_NAME(6) = "即印字"
-            .CntFP.mcntFPcolBColor(6) = gcolB即印字
-            .CntFP.mcntFPcolFColor(6) = gcolF即印字
+            .CntFP.mcntFPintF_FUNC(C_F即印刷) = True
+            .CntFP.mcntFPstrL_NAME(C_F即印刷) = "F6"
+            .CntFP.mcntFPstrB_NAME(C_F即印刷) = "即印字"
+            .CntFP.mcntFPcolBColor(C_F即印刷) = gcolB即印字
+            .CntFP.mcntFPcolFColor(C_F即印刷) = gcolF即印字
 
-            .CntFP.mcntFPintF_FUNC(7) = True
-            .CntFP.mcntFPstrL_NAME(7) = "F7"
-            .CntFP.mcntFPstrB_NAME(7) = "ＰＤＦ"
-            .CntFP.mcntFPcolBColor(7) = gcolBＰＤＦ
-            .CntFP.mcntFPcolFColor(7) = gcolFＰＤＦ
+            .CntFP.mcntFPintF_FUNC(C_FＰＤＦ) = True
+            .CntFP.mcntFPstrL_NAME(C_FＰＤＦ) = "F7"
+            .CntFP.mcntFPstrB_NAME(C_FＰＤＦ) = "ＰＤＦ"
+            .CntFP.mcntFPcolBColor(C_FＰＤＦ) = gcolBＰＤＦ
+            .CntFP.mcntFPcolFColor(C_FＰＤＦ) = gcolFＰＤＦ
 
-            .CntFP.mcntFPintF_FUNC(8) = True
-            .CntFP.mcntFPstrL_NAME(8) = "F8"
-            .CntFP.mcntFPstrB_NAME(8) = "ＣＳＶ"
-            .CntFP.mcntFPcolBColor(8) = gcolBＣＳＶ
-            .CntFP.mcntFPcolFColor(8) = gcolFＣＳＶ
+            .CntFP.mcntFPintF_FUNC(C_FＣＳＶ) = True
+            .CntFP.mcntFPstrL_NAME(C_FＣＳＶ) = "F8"
+            .CntFP.mcntFPstrB_NAME(C_FＣＳＶ) = "ＣＳＶ"
+            .CntFP.mcntFPcolBColor(C_FＣＳＶ) = gcolBＣＳＶ
+            .CntFP.mcntFPcolFColor(C_FＣＳＶ) = gcolFＣＳＶ
 
-            .CntFP.mcntFPintF_FUNC(9) = True
-            .CntFP.mcntFPstrL_NAME(9) = "F9"
-            .CntFP.mcntFPstrB_NAME(9) = "在庫集計"
-            .CntFP.mcntFPcolBColor(9) = Color.White
-            .CntFP.mcntFPcolFColor(9) = Color.Black
+            .CntFP.mcntFPintF_FUNC(C_F在庫集計) = True
+            .CntFP.mcntFPstrL_NAME(C_F在庫集計) = "F9"
+            .CntFP.mcntFPstrB_NAME(C_F在庫集計) = "在庫集計"
+            .CntFP.mcntFPcolBColor(C_F在庫集計) = Color.White
+            .CntFP.mcntFPcolFColor(C_F在庫集計) = Color.Black
 
-            .CntFP.mcntFPintF_FUNC(12) = False
-            .CntFP.mcntFPstrL_NAME(12) = "F12"
-            .CntFP.mcntFPstrB_NAME(12) = "実行"
-            .CntFP.mcntFPcolBColor(12) = Color.White
-            .CntFP.mcntFPcolFColor(12) = Color.Black
+            .CntFP.mcntFPintF_FUNC(C_F実行) = False
+            .CntFP.mcntFPstrL_NAME(C_F実行) = "F12"
+            .CntFP.mcntFPstrB_NAME(C_F実行) = "実行"
+            .CntFP.mcntFPcolBColor(C_F実行) = Color.White
+            .CntFP.mcntFPcolFColor(C_F実行) = Color.Black
 
-            .CntFP.mcntFPintF_FUNC(13) = False
-            .CntFP.mcntFPstrL_NAME(13) = "F1 "
-            .CntFP.mcntFPstrB_NAME(13) = "担当者"
-            .CntFP.mcntFPcolBColor(13) = Color.LightGray
-            .CntFP.mcntFPcolFColor(13) = Color.Black
+            .CntFP.mcntFPintF_FUNC(C_F担当) = False
+            .CntFP.mcntFPstrL_NAME(C_F担当) = "F1 "
+            .CntFP.mcntFPstrB_NAME(C_F担当) = "担当者"
+            .CntFP.mcntFPcolBColor(C_F担当) = Color.LightGray
+            .CntFP.mcntFPcolFColor(C_F担当) = Color.Black
 
-            .CntFP.mcntFPintF_FUNC(17) = False
-            .CntFP.mcntFPstrL_NAME(17) = "F5 "
-            .CntFP.mcntFPstrB_NAME(17) = "設定"
-            .CntFP.mcntFPcolBColor(17) = Color.LightGray
-            .CntFP.mcntFPcolFColor(17) = Color.Black
+            .CntFP.mcntFPintF_FUNC(C_F設定) = False
+            .CntFP.mcntFPstrL_NAME(C_F設定) = "F5 "
+            .CntFP.mcntFPstrB_NAME(C_F設定) = "設定"
+            .CntFP.mcntFPcolBColor(C_F設定) = Color.LightGray
+            .CntFP.mcntFPcolFColor(C_F設定) = Color.Black
 
             ' Copies the panel flags for keys 1 to 24 into Fkey, so both arrays must reach index
             ' 24.
@@ -399,16 +399,16 @@ Partial Public Class InventoryReportForm
 
             ' These replace the Fkey values just copied. Keys 3, 13 and 17 end up True here
             ' although their panel flags were set False.
-            .Fkey(1) = True
-            .Fkey(3) = True
-            .Fkey(5) = True
-            .Fkey(6) = True
-            .Fkey(7) = True
-            .Fkey(8) = True
-            .Fkey(12) = False
-            .Fkey(9) = True
-            .Fkey(13) = True
-            .Fkey(17) = True
+            .Fkey(C_F終了) = True
+            .Fkey(C_F中止) = True
+            .Fkey(C_F印刷) = True
+            .Fkey(C_F即印刷) = True
+            .Fkey(C_FＰＤＦ) = True
+            .Fkey(C_FＣＳＶ) = True
+            .Fkey(C_F実行) = False
+            .Fkey(C_F在庫集計) = True
+            .Fkey(C_F担当) = True
+            .Fkey(C_F設定) = True
 
             .subFkey_Function()
 
