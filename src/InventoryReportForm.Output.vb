@@ -283,7 +283,7 @@ Partial Public Class InventoryReportForm
         End With
 
         ' Once the form checks pass, the stock check on gdtbMain decides the result.
-        iRet = sub在庫確認処理(gdtbMain)
+        iRet = fnc在庫確認処理(gdtbMain)
 
         Return iRet
     End Function
@@ -306,7 +306,6 @@ Partial Public Class InventoryReportForm
         ' The file name gets ".PDF" appended when the user leaves the extension off.
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF" '書出し時に取得したファイル名の最後にチェック文字がない場合自動で付ける値を設定
         gobjCommDB.pfcCSV_Write_Main() 'PDF出力
-        Dim vPDF_Path_Name As String = gobjCommDB.mstrCSV_Write_File_Name 'PDF_PATH+NAME
         Dim intPDF_Write_Sts As Integer = gobjCommDB.mintCSV_Write_Status 'PDF出力ステータス取得
 
 

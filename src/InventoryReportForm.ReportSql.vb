@@ -18,8 +18,8 @@ Partial Public Class InventoryReportForm
     ''' </summary>
     Private Function fncSQL作成() As List(Of OracleCommand)
 
-        Dim strSQLList As New List(Of OracleCommand)
-        Dim strSQL As OracleCommand
+        Dim lstSQL As New List(Of OracleCommand)
+        Dim objCmd As OracleCommand
 
         ' DateTime.Parse throws FormatException if the From text is not a date, before any SQL is
         ' built.
@@ -42,7 +42,7 @@ Partial Public Class InventoryReportForm
             .Fnc日付範囲取得()
             .Fnc年月範囲取得()
             ' This is read back from mintEnd月日付, not from w_PrevDate. Its slashes are stripped
-            ' again at 251, so ZAIRI.S_DATE is compared with a plain 8-digit number.
+            ' again in the ZAIRI condition, so ZAIRI.S_DATE is compared with a plain 8-digit number.
             w_strStartDate = Format(.mintEnd月日付, "0000/00/00")
         End With
 
@@ -81,7 +81,7 @@ Partial Public Class InventoryReportForm
         ZAIOSQL.Append("(SELECT " & vbCrLf)
         ZAIOSQL.Append("  SYOHN.TENPO," & vbCrLf)
         ZAIOSQL.Append("  SYOHN.BUMON," & vbCrLf)
-        ' CD is aliased as JAN so that the join keys at 182-196 line up with the movement
+        ' CD is aliased as JAN so that the join keys below line up with the movement
         ' subqueries.
         ZAIOSQL.Append("  SYOHN.CD JAN," & vbCrLf)
         ZAIOSQL.Append("  SYOHN.DKIN," & vbCrLf)
@@ -111,7 +111,7 @@ Partial Public Class InventoryReportForm
         ZAIOSQL.Append("WHERE" & vbCrLf)
         ZAIOSQL.Append("  SITZM.KAISYA = " & gintIni会社.ToString & "  AND" & vbCrLf)
         ' The item-level purchase quantity includes KUBN 11 and 12 as well as 1 and 2. The
-        ' department amounts SIIRE and SIIREHEN use only 1 and 2 (276, 295).
+        ' department amounts SIIRE and SIIREHEN use only 1 and 2.
         ZAIOSQL.Append("  SITZM.KUBN IN (1,2,11,12)  AND " & vbCrLf)
         ZAIOSQL.Append("  SITZM.DELDATE = 0  AND " & vbCrLf)
         ZAIOSQL.Append("  SITZM.TENPO BETWEEN " & w_str店舗From & " AND " & w_str店舗To & "  AND" & vbCrLf)
@@ -147,7 +147,7 @@ Partial Public Class InventoryReportForm
         ZAIOSQL.Append("  IDOTZ" & vbCrLf)
         ZAIOSQL.Append("WHERE" & vbCrLf)
         ZAIOSQL.Append("  IDOTZ.KAISYA = " & gintIni会社.ToString & "  AND" & vbCrLf)
-        ' FRI takes FRKUBN 1, 11, 90 and 99 into the closing quantity. KUZUSI at 369-370 takes
+        ' FRI takes FRKUBN 1, 11, 90 and 99 into the closing quantity. KUZUSI below takes
         ' only KUBN 11 with FRKUBN 91, and it feeds KUZUSIP and KUZUSIE, not the closing stock.
         ZAIOSQL.Append("  IDOTZ.KUBN IN (11,12) AND " & vbCrLf)
         ZAIOSQL.Append("  IDOTZ.FRKUBN IN (1,11,90,99) AND " & vbCrLf)
@@ -167,9 +167,9 @@ Partial Public Class InventoryReportForm
         ZAIOSQL.Append("FROM" & vbCrLf)
         ZAIOSQL.Append("  ZAITZ," & vbCrLf)
         ' TANAD picks the latest count date within the report range for each store. Only ZAITZ
-        ' rows dated exactly that day are counted (158), so earlier counts in the same range are
-        ' ignored. The join at 156 has no (+), so a store with no count in range gets no TANA
-        ' rows, and its adjustment becomes 0 through NVL at 55.
+        ' rows dated exactly that day are counted, so earlier counts in the same range are
+        ' ignored. The join on TANAD.CD has no (+), so a store with no count in range gets no TANA
+        ' rows, and its adjustment becomes 0 through NVL.
         ZAIOSQL.Append("(SELECT" & vbCrLf)
         ZAIOSQL.Append("  TANRI.CD," & vbCrLf)
         ZAIOSQL.Append(" NVL( MAX(TANRI.TAN_DATE),0) TANA_DATE" & vbCrLf)
@@ -248,7 +248,7 @@ Partial Public Class InventoryReportForm
         SJCommandText.Append("NVL(SIIREHEN.SDKIN,0) * (-1) SIIREHEN," & vbCrLf)
         SJCommandText.Append("NVL(IDOIR.SDKIN,0) IDOIRI," & vbCrLf)
         SJCommandText.Append("NVL(IDODE.SDKIN,0) * (-1) IDODE," & vbCrLf)
-        ' SIIREHEN and IDODE are sign-flipped only in their own columns at 212 and 214. DUMIP and
+        ' SIIREHEN and IDODE are sign-flipped only in their own columns. DUMIP and
         ' DUMIE add the four sources as stored, without that flip.
         SJCommandText.Append("NVL(NVL(SIIRE.DUMIPKIN,0) + NVL(SIIREHEN.DUMIPKIN,0) + NVL(IDOIR.DUMIPKIN,0) + NVL(IDODE.DUMIPKIN,0),0) DUMIP," & vbCrLf)
         SJCommandText.Append("(NVL(KUZUSI.DUMIPKIN,0) * (-1)) KUZUSIP," & vbCrLf)
@@ -275,8 +275,8 @@ Partial Public Class InventoryReportForm
         SJCommandText.Append("  NVL(MZAIKO.RIEKI_DUMIKIN,0) RIEKI_DUMIKIN" & vbCrLf)
         SJCommandText.Append("FROM " & vbCrLf)
         ' BUMON and TENPO have no join condition between them, so every department in range is
-        ' paired with every store in range. MZAIKO is then outer-joined onto each pair (258, 261),
-        ' and pairs without an opening snapshot get 0 through NVL at 233-237.
+        ' paired with every store in range. MZAIKO is then outer-joined onto each pair,
+        ' and pairs without an opening snapshot get 0 through NVL.
         SJCommandText.Append("  BUMON,TENPO, " & vbCrLf)
         SJCommandText.Append("  (SELECT " & vbCrLf)
         SJCommandText.Append("    ZAIRI.BUMON, " & vbCrLf)
@@ -392,7 +392,7 @@ Partial Public Class InventoryReportForm
         SJCommandText.Append("WHERE" & vbCrLf)
         SJCommandText.Append("  IDOTZ.KAISYA = " & gintIni会社.ToString & "  AND" & vbCrLf)
         SJCommandText.Append("  IDOTZ.KUBN IN (1,2)  AND " & vbCrLf)
-        ' Rows with JAN = 0 are summed here on their own for the adjustment at 222. IDOIR and
+        ' Rows with JAN = 0 are summed here on their own for the ET_SDKIN adjustment. IDOIR and
         ' IDODE have no JAN filter, so they include these rows too.
         SJCommandText.Append("  IDOTZ.JAN = 0  AND " & vbCrLf)
         SJCommandText.Append("  IDOTZ.DELDATE = 0 AND " & vbCrLf)
@@ -465,7 +465,7 @@ Partial Public Class InventoryReportForm
         SJCommandText.Append("WHERE" & vbCrLf)
         SJCommandText.Append("  URTZM.KAISYA = " & gintIni会社.ToString & "  AND" & vbCrLf)
         ' Sales rows with JAN = 0, both KUBN 1 and 2, are summed at cost for the closing-stock
-        ' adjustment at 222.
+        ' adjustment in ET_SDKIN.
         SJCommandText.Append("  URTZM.JAN = 0 AND" & vbCrLf)
         SJCommandText.Append("  URTZM.KUBN IN (1,2) AND" & vbCrLf)
         SJCommandText.Append("  URTZM.DELDATE = 0 AND" & vbCrLf)
@@ -504,18 +504,18 @@ Partial Public Class InventoryReportForm
         ' A store and department pair is dropped only when all eight listed amounts are zero or
         ' missing. ARARI, DUMIP, DUMIE, KUZUSI and the JAN 0 department amounts are not tested, so
         ' a pair where only those are non-zero does not appear. These appends carry no line break.
-        ' The closing parenthesis at 458 is what separates the condition from ORDER BY, so
-        ' anything inserted here must start with a space.
+        ' The closing parenthesis is what separates the condition from ORDER BY, so anything
+        ' inserted here must start with a space.
         SJCommandText.Append("  ( NVL(SIIRE.SDKIN,0) != 0 OR NVL(SIIREHEN.SDKIN,0) != 0 OR")
         SJCommandText.Append(" NVL(IDOIR.SDKIN,0) != 0 OR NVL(IDODE.SDKIN,0) != 0 OR")
         SJCommandText.Append(" NVL(URI.URKIN,0) != 0 OR NVL(URIHEN.URKIN,0) != 0 OR")
         SJCommandText.Append(" NVL(ZAIKO.ZAI_SDKIN,0) != 0 OR NVL(ET_ZAIKO.ET_SDKIN,0) != 0 )")
         SJCommandText.Append("ORDER BY ZAIKO.TENPO,ZAIKO.BUMON " & vbCrLf)
 
-        strSQL = New OracleCommand(SJCommandText.ToString)
-        strSQL.BindByName = True
-        strSQL.Parameters.Add("P_KAISYA", OracleDbType.Int32, gintIni会社, ParameterDirection.Input)
-        strSQLList.Add(strSQL)
+        objCmd = New OracleCommand(SJCommandText.ToString)
+        objCmd.BindByName = True
+        objCmd.Parameters.Add("P_KAISYA", OracleDbType.Int32, gintIni会社, ParameterDirection.Input)
+        lstSQL.Add(objCmd)
 
 
         ' The detail command is always the first element of the list. The store-total command is
@@ -549,7 +549,8 @@ Partial Public Class InventoryReportForm
             SSJCommandText.Append("FROM (" & vbCrLf)
             ' The whole detail query, ORDER BY included, becomes an inline view. The outer query
             ' refers to its column aliases (TENPO_CD, ST_SDKIN and the rest), so renaming a column
-            ' in the detail SELECT must be mirrored here. The final order comes only from 497.
+            ' in the detail SELECT must be mirrored here. The final order comes only from the ORDER
+            ' BY below.
             SSJCommandText.Append(SJCommandText.ToString)
             SSJCommandText.Append(" ) ZAISYU  " & vbCrLf)
 
@@ -559,14 +560,14 @@ Partial Public Class InventoryReportForm
             SSJCommandText.Append("ORDER BY ZAISYU.TENPO_CD " & vbCrLf)
 
 
-            strSQL = New OracleCommand(SSJCommandText.ToString)
-            strSQL.BindByName = True
-            strSQL.Parameters.Add("P_KAISYA", OracleDbType.Int32, gintIni会社, ParameterDirection.Input)
-            strSQLList.Add(strSQL)
+            objCmd = New OracleCommand(SSJCommandText.ToString)
+            objCmd.BindByName = True
+            objCmd.Parameters.Add("P_KAISYA", OracleDbType.Int32, gintIni会社, ParameterDirection.Input)
+            lstSQL.Add(objCmd)
 
         End If
 
-        Return strSQLList
+        Return lstSQL
 
     End Function
 

@@ -12,12 +12,11 @@ Partial Public Class InventoryReportForm
     '以下の条件すべてを満たしていればTrueを返す 実行されていない場合はFalse
     '１−１」　ZAIRIテーブルにデータが存在する
     '前月のS_DATE値は開始日付の当月月初の前日の値
-    Private Function sub在庫確認処理(ByRef objDT As DataTable) As Boolean
-        sub在庫確認処理 = True
-        sub在庫確認処理 = fnc在庫確認SQL作成()
+    Private Function fnc在庫確認処理(ByRef objDT As DataTable) As Boolean
+        fnc在庫確認処理 = fnc在庫確認SQL作成()
         ' This message appears both when no row exists and when the query failed, because
         ' fncSQL_Read_Exec returns False in both cases.
-        If sub在庫確認処理 = False Then
+        If fnc在庫確認処理 = False Then
             MsgBox("先月のデータがありません。在庫集計を行ってください。")
         End If
 
@@ -25,7 +24,6 @@ Partial Public Class InventoryReportForm
     '指定された日付範囲の開始年月日の前月のZAIRI(在庫テーブル)にデータが存在するか?
 
     Private Function fnc在庫確認SQL作成() As Boolean
-        Dim mListCom As New List(Of OracleCommand)
         Dim mstrCom As New StringBuilder
         ' txt日付From must parse as a date. Otherwise Parse throws here, and nothing in this
         ' function catches it.
@@ -34,7 +32,6 @@ Partial Public Class InventoryReportForm
         Dim d月初開始前日 As Date
         Dim str前月SDATE_Before As String
         Dim str前月SDATE As String
-        Dim blnRet As Boolean = False
 
         ' Subtracting one day from the first of the From month gives the last day of the month
         ' before. A From date of 15 July gives 30 June, formatted as yyyyMMdd.
@@ -77,8 +74,7 @@ Partial Public Class InventoryReportForm
 
         ' True as soon as any one store and department row in range exists. It does not require
         ' every pair to have been totalled.
-        blnRet = fncSQL_Read_Exec(mstrCom.ToString)
-        Return blnRet
+        Return fncSQL_Read_Exec(mstrCom.ToString)
 
     End Function
     '------------------------------------------------------------------------------------
@@ -114,7 +110,7 @@ Partial Public Class InventoryReportForm
                 End If
                 MsgBox("前月の在庫データを登録しました")
 
-                .CntFP.mcntFPintPbar(1) = CInt(0)
+                .CntFP.mcntFPintPbar(1) = 0
                 .CntFP.cntsubFP_Disp(6)
             Else
                 .CntFP.mcntFPintPbar(1) = 0

@@ -22,13 +22,12 @@ Partial Public Class InventoryReportForm
         Dim lstrSQL_ZAI As StringBuilder
         Dim lstrSUB As StringBuilder
         Dim lstrSQL_ZAI_ET As StringBuilder
-        Dim lstrStartDate As Date
+        Dim ldtmStartDate As Date
         Dim ldtm日付From As Date
         Dim strZAIRIStartDate As String
 
         Dim lst_lobjOraDBList As New List(Of OracleCommand)
 
-        Dim lintINS_CNT As Integer = 0
         Dim lint対象日付 As Integer
 
         ' The To date text with slashes removed, "yyyy/MM/dd" becoming the integer yyyyMMdd, is
@@ -40,11 +39,11 @@ Partial Public Class InventoryReportForm
         ' The first day of the From month minus one day gives the last day of the previous month,
         ' which crosses into the previous year for a January From. Movements are counted from the
         ' day after it, the first day of the From month, so a From later in the month skips none.
-        lstrStartDate = New Date(ldtm日付From.Year, ldtm日付From.Month, 1).AddDays(-1)
+        ldtmStartDate = New Date(ldtm日付From.Year, ldtm日付From.Month, 1).AddDays(-1)
 
         With gobj日付管理
-            .mintStartDate = lstrStartDate.ToString("yyyyMMdd")
-            .mintEndDate = lstrStartDate.ToString("yyyyMMdd")
+            .mintStartDate = ldtmStartDate.ToString("yyyyMMdd")
+            .mintEndDate = ldtmStartDate.ToString("yyyyMMdd")
             .Fnc日付範囲取得()
             .Fnc年月範囲取得()
             strZAIRIStartDate = Format(.mintEnd月日付, "0000/00/00")
@@ -466,7 +465,7 @@ Partial Public Class InventoryReportForm
         lobjOraCmd.Parameters.Add("P_TENPO_TO", OracleDbType.Varchar2, gFrmプリント範囲.txt店舗To.Text, ParameterDirection.Input)
         lobjOraCmd.Parameters.Add("P_BUMON_FROM", OracleDbType.Varchar2, gFrmプリント範囲.txt部門From.Text, ParameterDirection.Input)
         lobjOraCmd.Parameters.Add("P_BUMON_TO", OracleDbType.Varchar2, gFrmプリント範囲.txt部門To.Text, ParameterDirection.Input)
-        lobjOraCmd.Parameters.Add("P_SDATE_FROM", OracleDbType.Varchar2, lstrStartDate.AddDays(1).ToString("yyyyMMdd"), ParameterDirection.Input)
+        lobjOraCmd.Parameters.Add("P_SDATE_FROM", OracleDbType.Varchar2, ldtmStartDate.AddDays(1).ToString("yyyyMMdd"), ParameterDirection.Input)
         lobjOraCmd.Parameters.Add("P_SDATE_TO", OracleDbType.Varchar2, gFrmプリント範囲.txt日付To.Text.Replace("/", ""), ParameterDirection.Input)
         lobjOraCmd.Parameters.Add("P_KAISYA", OracleDbType.Int32, gintIni会社, ParameterDirection.Input)
 
