@@ -25,30 +25,28 @@ Public Class mFrmRptPrint
 
         ' 画面コントロール初期表示処理
 
-        Dim Frm As cls画面.mcls画面 = gobj画面
-        Frm.Pint画面解像度 = gobjCommDB.Xml初期設定.Xml画面解像度
-        Frm.sub画面Check()
+        gobj画面.Pint画面解像度 = gobjCommDB.Xml初期設定.Xml画面解像度
+        gobj画面.sub画面Check()
 
         '開始位置 0:中央　1:位置指定
-        Select Case Frm.PintStartPosition
+        Select Case gobj画面.PintStartPosition
             Case 0
                 Me.StartPosition = FormStartPosition.CenterScreen
             Case 1
                 Me.StartPosition = FormStartPosition.Manual
                 Me.Location = New Point(0, 0)
         End Select
-        ' The form and viewer sizes come from Frm after sub画面Check has run, so that call must stay
-        ' first.
-        Me.Size = New Size(Frm.PintFrmWidth, Frm.PintFrmHeight)
-        Me.Viewer1.Height = Frm.PintVewHeight
-        Me.Viewer1.Width = Frm.PintVewWidth
+        ' The form and viewer sizes come from gobj画面 after sub画面Check has run, so that call must
+        ' stay first.
+        Me.Size = New Size(gobj画面.PintFrmWidth, gobj画面.PintFrmHeight)
+        Me.Viewer1.Height = gobj画面.PintVewHeight
+        Me.Viewer1.Width = gobj画面.PintVewWidth
         Me.Viewer1.ReportViewer.Zoom = CType(gobj画面.PdecZoom, Single)
 
-        Frm = Nothing
         RemoveHandler Me.Invalidated, AddressOf mFrmRptPrint_Invalidated
     End Sub
 
-    Private Sub mFrmRptPrint_get_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub mFrmRptPrint_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         ' These run before any output branch; each log line formats mintPrintSEQ_999 to eight
         ' digits, e.g. 42 becomes 00000042.
         gobjCommDB.pfcGetSysdate()
@@ -57,13 +55,13 @@ Public Class mFrmRptPrint
             Case 1 '表示
                 ' The STA background thread only hands subCreateRun back to the UI thread, so Load
                 ' returns and the form shows while the preview is built.
-                Dim objThread As New System.Threading.Thread(AddressOf Thread1)
+                Dim objThread As New System.Threading.Thread(AddressOf subCreateThread)
                 objThread.IsBackground = True
                 objThread.SetApartmentState(Threading.ApartmentState.STA)
                 objThread.Start()
 
                 '文書管理ログ出力
-                gobjCommDB.psbログ出力("mFrmRptPrint," _
+                gobjCommDB.psbログ出力(mstrPGMID & "," _
                                        & Replace(Replace(gHeaderTitle, "　", ""), " ", "") _
                                        & "プレビュー ,文書管理連番 :" _
                                        & Format(gobjCommDB.mintPrintSEQ_999, "00000000") _
@@ -72,7 +70,7 @@ Public Class mFrmRptPrint
 
                 Dim rpt As New RptH2552MHOut
                 rpt.DataSource = gobjDT ' データをバインド
-                Dim Printer_FlgNG As Boolean = False
+                Dim blnPrinted As Boolean = False
                 Viewer1.Document = rpt.Document ' データをバインドしたものをViewerにわたす
                 ' A blank gstrPrinterNm keeps the configured gstrIniプリンター; any other value
                 ' replaces it.
@@ -91,17 +89,17 @@ Public Class mFrmRptPrint
 
                     ' The name must match an installed printer exactly; if none matches, the
                     ' dialog path below is used instead.
-                    For Each Printer_FlgOK As String In System.Drawing.Printing.PrinterSettings.InstalledPrinters
-                        If Printer_FlgOK = gstrIniプリンター Then
+                    For Each strPrinterName As String In System.Drawing.Printing.PrinterSettings.InstalledPrinters
+                        If strPrinterName = gstrIniプリンター Then
                             rpt.Document.Printer.PrinterName = gstrIniプリンター
                             rpt.Run(False) ' パラメータは特になく、フラグを変数へ
                             GrapeCity.ActiveReports.PrintExtension.Print(rpt.Document, False, False)
-                            Printer_FlgNG = True
+                            blnPrinted = True
                             Exit For
                         End If
                     Next
 
-                    If Printer_FlgNG = False Then
+                    If blnPrinted = False Then
                         rpt.Run(False) ' パラメータは特になく、フラグを変数へ
                         GrapeCity.ActiveReports.PrintExtension.Print(rpt.Document, True, True)
                     End If
@@ -111,7 +109,7 @@ Public Class mFrmRptPrint
                 ' Close does not leave this method, so the log line below is still written.
                 Me.Close() ' 自分を閉じる
 
-                gobjCommDB.psbログ出力("mFrmRptPrint," _
+                gobjCommDB.psbログ出力(mstrPGMID & "," _
                                        & Replace(Replace(gHeaderTitle, "　", ""), " ", "") _
                                        & "即印字 ,文書管理連番 :" _
                                        & Format(gobjCommDB.mintPrintSEQ_999, "00000000") _
@@ -128,7 +126,7 @@ Public Class mFrmRptPrint
 
                 Me.Close() ' 自分を閉じる
                 '文書管理ログ出力
-                gobjCommDB.psbログ出力("mFrmRptPrint," _
+                gobjCommDB.psbログ出力(mstrPGMID & "," _
                                        & Replace(Replace(gHeaderTitle, "　", ""), " ", "") _
                                        & "ＰＤＦ ,文書管理連番 :" _
                                        & Format(gobjCommDB.mintPrintSEQ_999, "00000000") _
@@ -139,7 +137,7 @@ Public Class mFrmRptPrint
     ''' <summary>
     ''' Invoke blocks this thread until subCreateRun has finished on the thread that owns Viewer1.
     ''' </summary>
-    Private Sub Thread1()
+    Private Sub subCreateThread()
         ' 別スレッドでcreatereportを呼び出す
         Me.Viewer1.Invoke(New CreatereportDelegate(AddressOf subCreateRun))
     End Sub
@@ -158,7 +156,7 @@ Public Class mFrmRptPrint
 
     End Sub
 
-    Private Sub rptmFrmRptPrint_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+    Private Sub mFrmRptPrint_Shown(sender As Object, e As EventArgs) Handles Me.Shown
 
         ' フォーム設定
         With Me
