@@ -5,7 +5,7 @@ Imports System.Runtime.InteropServices
 
 Imports Oracle.DataAccess.Client                                'Oracle用
 Imports Oracle.DataAccess.Types                                 'Oracle用
-Imports cls共通処理
+Imports cls共通
 Imports cls画面                                                 '画面クラス
 Imports cntHaedPanel86                                          '帳票パネルUC
 Imports cntFkeyPanel86                                          'ファンクションバーUC
@@ -610,12 +610,12 @@ Partial Public Class InventoryReportForm
     End Function
     Private Function fncCSV_Write_Title_Sub() As Boolean
         Dim blnRec As Boolean = True                                            '実行フラグ
-        Dim srt作成TITLE As String = ""                                          'ＣＳＶ作成項目
+        Dim str作成TITLE As String = ""                                          'ＣＳＶ作成項目
 
         With gudt帳票ヘッダー項目Data(1)
             ' Header definition 1 supplies one name, used twice with code and name suffixes.
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm1 & "ｺｰﾄﾞ,"
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm1 & "名称,"
+            str作成TITLE = str作成TITLE & .mstrHeaderNm1 & "ｺｰﾄﾞ,"
+            str作成TITLE = str作成TITLE & .mstrHeaderNm1 & "名称,"
         End With
 
         With gudt帳票ヘッダー項目Data(2)
@@ -623,38 +623,38 @@ Partial Public Class InventoryReportForm
             ' out of line.
             If gudtラジオボックス項目Data(1).mblnchkNm1_Chk = False Then
 
-                srt作成TITLE = srt作成TITLE & .mstrHeaderNm1 & ","
-                srt作成TITLE = srt作成TITLE & .mstrHeaderNm2 & ","
+                str作成TITLE = str作成TITLE & .mstrHeaderNm1 & ","
+                str作成TITLE = str作成TITLE & .mstrHeaderNm2 & ","
             End If
 
             ' These 21 titles must match, in order, the 17 raw and 4 computed value columns
             ' written per row.
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm3 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm4 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm5 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm6 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm7 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm8 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm9 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm10 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm11 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm12 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm13 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm14 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm15 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm16 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm17 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm18 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm19 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm20 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm21 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm22 & ","
-            srt作成TITLE = srt作成TITLE & .mstrHeaderNm23 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm3 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm4 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm5 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm6 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm7 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm8 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm9 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm10 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm11 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm12 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm13 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm14 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm15 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm16 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm17 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm18 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm19 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm20 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm21 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm22 & ","
+            str作成TITLE = str作成TITLE & .mstrHeaderNm23 & ","
 
         End With
 
         ' The write result is returned directly. No message is shown here on failure.
-        blnRec = gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, srt作成TITLE)         'True：接続状態を引き継ぐ、False：切断する
+        blnRec = gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, str作成TITLE)         'True：接続状態を引き継ぐ、False：切断する
 
         Return blnRec                                                           '実行フラグを戻す
     End Function

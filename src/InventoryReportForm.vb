@@ -1,7 +1,6 @@
 Option Explicit On
 
 Imports H2552MH.ModH2552MH_Main
-Imports H2552MH.ModH2552MH_関数
 
 Imports cntFkeyPanel86
 Imports cntHaedPanel86
