@@ -34,10 +34,10 @@ Public Class FrmH2552MH_設定
         Me.CntFP.mcntFPstrB_NAME(F実行) = "実行"
         Me.CntFP.mcntFPcolBColor(F実行) = Color.WhiteSmoke
         Me.CntFP.mcntFPcolFColor(F実行) = Color.DarkGreen
-        Dim ibyte As Integer
+        Dim i As Integer
         ' Slot 0 of Fkey is never set; slots 1 to 24 copy the panel's enabled flags.
-        For ibyte = 1 To 24
-            Fkey(ibyte) = Me.CntFP.mcntFPintF_FUNC(ibyte)
+        For i = 1 To 24
+            Fkey(i) = Me.CntFP.mcntFPintF_FUNC(i)
         Next
         Me.CntFP.cntsubFP_Disp(1)
 

@@ -54,7 +54,7 @@ Partial Class mFrm在庫集計
         Me.pbrsyori.Size = New System.Drawing.Size(224, 24)
         Me.pbrsyori.TabIndex = 12
         '
-        'mFrm集計中
+        'mFrm在庫集計
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
@@ -66,7 +66,7 @@ Partial Class mFrm在庫集計
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
-        Me.Name = "mFrm集計中"
+        Me.Name = "mFrm在庫集計"
         Me.ShowInTaskbar = False
         Me.SizeGripStyle = System.Windows.Forms.SizeGripStyle.Hide
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
